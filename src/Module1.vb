@@ -23,7 +23,9 @@ Imports System.Windows.Forms
 ''' </summary>
 Module Module1
     'user32.dll: FlashWindow---Windows notification system that highlights the Task Bar when a message is sent but not received
-    Declare Function GetTickCount Lib "kernel32" () As Integer 'milliseconds between readings
+    Function GetTickCount() As Integer 'milliseconds between readings
+        Return Environment.TickCount
+    End Function
 
 
     Public myDeviceDetected As Boolean
@@ -1197,7 +1199,7 @@ Module Module1
     Public SenGood(20) As Integer
     ''' <summary>
     ''' The request as sent. GetModData matches the reply's address against mods(0), its function
-    ''' against mods(1), a write echo against mods(3), and a read byte count against twice mods(5).
+    ''' against mods(1), a write echo against mods(2), and a read byte count against twice mods(5).
     ''' </summary>
     Public mods(8) As Byte
     ''' <summary>
@@ -1642,8 +1644,8 @@ Module Module1
                 Next
                 recnt = 255
 
-            ElseIf CommData(count1) = mods(0) And CommData(count1 + 1) = mods(1) And CommData(count1 + 2) = mods(3) Then  ' forced write response function 6 and 16
-                ' A write reply is recognised by its third byte echoing mods(3). Eight bytes from
+            ElseIf CommData(count1) = mods(0) And CommData(count1 + 1) = mods(1) And CommData(count1 + 2) = mods(2) Then  ' forced write response function 6 and 16
+                ' A write reply is recognised by its third byte echoing mods(2). Eight bytes from
                 ' count1 are copied, the size of a function 6 or 16 echo: address, function,
                 ' register address, value or count, then the CRC.
                 CommNoRec = 1 ' written to OK

@@ -16,8 +16,8 @@ Public Class USB_code
     Dim HidGuid As System.Guid
     Dim LastDevice As Boolean
     Dim MemberIndex As Integer
-    Dim MyProductID As Integer = &H5500
-    Dim MyVendorID As Integer = &H4B4
+    Friend MyProductID As Integer = &H5500
+    Friend MyVendorID As Integer = &H4B4
     Dim Result As Integer
     Dim Security As SECURITY_ATTRIBUTES
     Dim MyDebugging As New Debugging
@@ -27,7 +27,7 @@ Public Class USB_code
     Dim MyDeviceManagement As New DeviceManagement
 
 
-    Private hidHandle As Microsoft.Win32.SafeHandles.SafeFileHandle
+    Friend hidHandle As Microsoft.Win32.SafeHandles.SafeFileHandle
     Private hidUsage As String
     Private readHandle As Microsoft.Win32.SafeHandles.SafeFileHandle
     Private writeHandle As Microsoft.Win32.SafeHandles.SafeFileHandle

@@ -54,5 +54,41 @@ Namespace My
                 Return CType(Me("mpxConnectionString"),String)
             End Get
         End Property
+        
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.ConnectionString),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Data Source=dbserver.example\RENLAVIO_SERVICE; Initial Catalog=RMA2000SQLA; Integrat"& _ 
+            "ed Security=true")>  _
+        Public ReadOnly Property RMAConnectionString() As String
+            Get
+                Return CType(Me("RMAConnectionString"),String)
+            End Get
+        End Property
+        
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("")>  _
+        Public ReadOnly Property HidDevice() As String
+            Get
+                Return CType(Me("HidDevice"),String)
+            End Get
+        End Property
     End Class
+End Namespace
+
+Namespace My
+    
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute(),  _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+     Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute()>  _
+    Friend Module MySettingsProperty
+        
+        <Global.System.ComponentModel.Design.HelpKeywordAttribute("My.Settings")>  _
+        Friend ReadOnly Property Settings() As Global.rs485.My.MySettings
+            Get
+                Return Global.rs485.My.MySettings.Default
+            End Get
+        End Property
+    End Module
 End Namespace
