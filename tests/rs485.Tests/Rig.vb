@@ -25,11 +25,10 @@ Public Module Rig
     End Property
 
     Private Sub Start()
-        AddHandler AppDomain.CurrentDomain.ProcessExit, Sub() helpers.ForEach(Sub(p) p.Kill())
         Line("COM1", "DEV1")
         Line("COM2", "DEV2")
         Dim webPort As Integer = FreePort()
-        Helper("/usr/bin/pymodbus.server", "--no-repl --web-port " & webPort & " run -s serial -f rtu -p DEV1 -u 1")
+        Helper("/usr/bin/pymodbus.server --no-repl --web-port " & webPort & " run -s serial -f rtu -p DEV1 -u 1")
         ' The sensor listens on its web port once it is serving DEV1.
         Dim started As Date = Now
         Do
@@ -55,24 +54,22 @@ Public Module Rig
         ui.SetApartmentState(ApartmentState.STA)
         ui.IsBackground = True
         ui.Start()
-        shown.WaitOne()
+        If Not shown.WaitOne(60000) Then Throw New TimeoutException("The window did not show.")
     End Sub
 
-    Private Sub Helper(ByVal program As String, ByVal arguments As String)
-        Dim info As New ProcessStartInfo(program, arguments)
+    Private Sub Helper(ByVal command As String)
+        ' The helper's shell waits on a pipe from the tests and stops the helper when the tests
+        ' end and the pipe closes.
+        Dim info As New ProcessStartInfo("/bin/sh", "-c '" & command & " >/dev/null 2>&1 & read x; kill $!'")
         info.UseShellExecute = False
-        info.RedirectStandardOutput = True
-        info.RedirectStandardError = True
-        Dim p As Process = Process.Start(info)
-        p.BeginOutputReadLine()
-        p.BeginErrorReadLine()
-        helpers.Add(p)
+        info.RedirectStandardInput = True
+        helpers.Add(Process.Start(info))
     End Sub
 
     Private Sub Line(ByVal port As String, ByVal device As String)
         File.Delete(port)
         File.Delete(device)
-        Helper("socat", "pty,raw,echo=0,link=" & port & " pty,raw,echo=0,link=" & device)
+        Helper("socat pty,raw,echo=0,link=" & port & " pty,raw,echo=0,link=" & device)
         While Not (File.Exists(port) And File.Exists(device))
             Thread.Sleep(50)
         End While
