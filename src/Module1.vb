@@ -1975,7 +1975,7 @@ Module Module1
         ' order matters.
         Dim SQLString As String
 
-        SQLString = "Data Source=dbserver.example\RENLAVIO_SERVICE; Initial Catalog=RMA2000SQLA; Integrated Security=true"
+        SQLString = My.Settings.RMAConnectionString
         connection = New SqlConnection(SQLString)
         connection.Open()
 
@@ -2009,7 +2009,7 @@ Module Module1
         ' earlier row, or the default 300.
         Dim SQLString As String
 
-        SQLString = "Data Source=dbserver.example\RENLAVIO_SERVICE; Initial Catalog=RMA2000SQLA; Integrated Security=true"
+        SQLString = My.Settings.RMAConnectionString
         connection = New SqlConnection(SQLString)
         connection.Open()
 
@@ -2039,7 +2039,7 @@ Module Module1
         ' Same pattern with column 2 read as text and "0.25" as the fallback.
         Dim SQLString As String
 
-        SQLString = "Data Source=dbserver.example\RENLAVIO_SERVICE; Initial Catalog=RMA2000SQLA; Integrated Security=true"
+        SQLString = My.Settings.RMAConnectionString
         connection = New SqlConnection(SQLString)
         connection.Open()
 

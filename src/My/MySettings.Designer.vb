@@ -57,7 +57,6 @@ Namespace My
         
         <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
-         Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.ConnectionString),  _
          Global.System.Configuration.DefaultSettingValueAttribute("Data Source=dbserver.example\RENLAVIO_SERVICE; Initial Catalog=RMA2000SQLA; Integrat"& _ 
             "ed Security=true")>  _
         Public ReadOnly Property RMAConnectionString() As String
