@@ -109,6 +109,7 @@ Partial Class Form1
         '
         'TB_CommInfo
         '
+        Me.TB_CommInfo.Multiline = True
         Me.TB_CommInfo.ReadOnly = True
         Me.TB_CommInfo.Location = New System.Drawing.Point(200, 10)
         Me.TB_CommInfo.Name = "TB_CommInfo"
