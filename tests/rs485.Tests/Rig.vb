@@ -25,6 +25,24 @@ Public Module Rig
     End Property
 
     Private Sub Start()
+        ' The window is made first, on its own thread, while nothing else is under way: Mono's
+        ' connection to the display failed now and then while the helpers were starting. It is
+        ' shown once the lines and the sensor are up.
+        Dim made As New ManualResetEvent(False)
+        Dim linesUp As New ManualResetEvent(False)
+        Dim shown As New ManualResetEvent(False)
+        Dim ui As New Thread(Sub()
+                                 mForm = Form1.DefInstance
+                                 made.Set()
+                                 linesUp.WaitOne()
+                                 AddHandler mForm.Shown, Sub() shown.Set()
+                                 Application.Run(mForm)
+                             End Sub)
+        ui.SetApartmentState(ApartmentState.STA)
+        ui.IsBackground = True
+        ui.Start()
+        If Not made.WaitOne(60000) Then Throw New TimeoutException("The window was not made.")
+
         Line("COM1", "DEV1")
         Line("COM2", "DEV2")
         Dim webPort As Integer = FreePort()
@@ -45,15 +63,7 @@ Public Module Rig
         mDevice.ReadTimeout = 2000
         mDevice.Open()
 
-        Dim shown As New ManualResetEvent(False)
-        Dim ui As New Thread(Sub()
-                                 mForm = Form1.DefInstance
-                                 AddHandler mForm.Shown, Sub() shown.Set()
-                                 Application.Run(mForm)
-                             End Sub)
-        ui.SetApartmentState(ApartmentState.STA)
-        ui.IsBackground = True
-        ui.Start()
+        linesUp.Set()
         If Not shown.WaitOne(60000) Then Throw New TimeoutException("The window did not show.")
     End Sub
 
