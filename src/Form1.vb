@@ -47,14 +47,16 @@ Public Class Form1
         ' count (the value for function 6) high and low byte, then the CRC low and high byte.
         Dim request(7) As Byte
         Dim tx As String = ""
-        Dim i As Integer
+        Dim i, register, count As Integer
         Try
             mods(0) = CByte(TB_Sennum.Text)
             mods(1) = CByte(TB_Command_R.Text)
-            mods(2) = CByte(CInt(TB_Address_R.Text) \ 256)
-            mods(3) = CByte(CInt(TB_Address_R.Text) And 255)
-            mods(4) = CByte(CInt(TB_NumReg.Text) \ 256)
-            mods(5) = CByte(CInt(TB_NumReg.Text) And 255)
+            register = CInt(TB_Address_R.Text)
+            count = CInt(TB_NumReg.Text)
+            mods(2) = CByte(register \ 256)
+            mods(3) = CByte(register And 255)
+            mods(4) = CByte(count \ 256)
+            mods(5) = CByte(count And 255)
         Catch ex As Exception
             DisplayException("Form1.B_Send_Click", ex)
             Exit Sub
