@@ -119,12 +119,19 @@ Public Module Rig
     ''' </summary>
     Public Sub Send(ByVal sensor As String, ByVal func As String, ByVal address As String, ByVal count As String)
         OnForm(Sub()
-                   Window.TB_Sennum.Text = sensor
-                   Window.TB_Command_R.Text = func
-                   Window.TB_Address_R.Text = address
-                   Window.TB_NumReg.Text = count
+                   Fill(sensor, func, address, count)
                    Window.B_Send.PerformClick()
                End Sub)
+    End Sub
+
+    ''' <summary>
+    ''' Fills the request fields; call it on the window's thread.
+    ''' </summary>
+    Public Sub Fill(ByVal sensor As String, ByVal func As String, ByVal address As String, ByVal count As String)
+        Window.TB_Sennum.Text = sensor
+        Window.TB_Command_R.Text = func
+        Window.TB_Address_R.Text = address
+        Window.TB_NumReg.Text = count
     End Sub
 
     ''' <summary>
@@ -148,8 +155,12 @@ Public Module Rig
 
     Public Function LastLine(ByVal box As RichTextBox) As String
         ' The last line that is not empty.
+        Return OnFormText(Function() box.Lines.Last(Function(l) l <> ""))
+    End Function
+
+    Public Function OnFormText(ByVal read As Func(Of String)) As String
         Dim text As String = ""
-        OnForm(Sub() text = box.Lines.Last(Function(l) l <> ""))
+        OnForm(Sub() text = read())
         Return text
     End Function
 End Module

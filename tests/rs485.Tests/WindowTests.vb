@@ -123,20 +123,7 @@ Public Class WindowTests
                End Sub)
     End Sub
 
-    Private Sub Fill(ByVal sensor As String, ByVal func As String, ByVal address As String, ByVal count As String)
-        Window.TB_Sennum.Text = sensor
-        Window.TB_Command_R.Text = func
-        Window.TB_Address_R.Text = address
-        Window.TB_NumReg.Text = count
-    End Sub
-
     Private Function Fields() As String()
         Return {Window.TB_Sennum.Text, Window.TB_Command_R.Text, Window.TB_Address_R.Text, Window.TB_NumReg.Text}
-    End Function
-
-    Private Function OnFormText(ByVal read As Func(Of String)) As String
-        Dim text As String = ""
-        OnForm(Sub() text = read())
-        Return text
     End Function
 End Class
