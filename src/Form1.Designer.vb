@@ -40,7 +40,7 @@ Partial Class Form1
         Me.CBX_monitor = New System.Windows.Forms.CheckBox()
         Me.CBX_RX_Error_data = New System.Windows.Forms.CheckBox()
         Me.L_ParmSelect = New System.Windows.Forms.Label()
-        Me.NUD_ParmSelect = New System.Windows.Forms.NumericUpDown()
+        Me.CB_ParmSelect = New System.Windows.Forms.ComboBox()
         Me.B_SaveSetup = New System.Windows.Forms.Button()
         Me.B_SaveDefault = New System.Windows.Forms.Button()
         Me.B_LoadSetup = New System.Windows.Forms.Button()
@@ -54,7 +54,6 @@ Partial Class Form1
         Me.RTB_Error_Data = New System.Windows.Forms.RichTextBox()
         Me.LB_Errors = New System.Windows.Forms.ListBox()
         Me.P_Communication.SuspendLayout()
-        CType(Me.NUD_ParmSelect, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
         'P_Communication
@@ -74,7 +73,7 @@ Partial Class Form1
         Me.P_Communication.Controls.Add(Me.CBX_monitor)
         Me.P_Communication.Controls.Add(Me.CBX_RX_Error_data)
         Me.P_Communication.Controls.Add(Me.L_ParmSelect)
-        Me.P_Communication.Controls.Add(Me.NUD_ParmSelect)
+        Me.P_Communication.Controls.Add(Me.CB_ParmSelect)
         Me.P_Communication.Controls.Add(Me.B_SaveSetup)
         Me.P_Communication.Controls.Add(Me.B_SaveDefault)
         Me.P_Communication.Controls.Add(Me.B_LoadSetup)
@@ -212,13 +211,13 @@ Partial Class Form1
         Me.L_ParmSelect.Size = New System.Drawing.Size(35, 20)
         Me.L_ParmSelect.TabIndex = 15
         '
-        'NUD_ParmSelect
+        'CB_ParmSelect
         '
-        Me.NUD_ParmSelect.Maximum = New Decimal(New Integer() {50, 0, 0, 0})
-        Me.NUD_ParmSelect.Location = New System.Drawing.Point(50, 110)
-        Me.NUD_ParmSelect.Name = "NUD_ParmSelect"
-        Me.NUD_ParmSelect.Size = New System.Drawing.Size(60, 20)
-        Me.NUD_ParmSelect.TabIndex = 16
+        Me.CB_ParmSelect.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.CB_ParmSelect.Location = New System.Drawing.Point(50, 110)
+        Me.CB_ParmSelect.Name = "CB_ParmSelect"
+        Me.CB_ParmSelect.Size = New System.Drawing.Size(60, 21)
+        Me.CB_ParmSelect.TabIndex = 16
         '
         'B_SaveSetup
         '
@@ -324,7 +323,6 @@ Partial Class Form1
         Me.Text = "Form1"
         Me.P_Communication.ResumeLayout(False)
         Me.P_Communication.PerformLayout()
-        CType(Me.NUD_ParmSelect, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
 
     End Sub
@@ -345,7 +343,7 @@ Partial Class Form1
     Friend WithEvents CBX_monitor As System.Windows.Forms.CheckBox
     Friend WithEvents CBX_RX_Error_data As System.Windows.Forms.CheckBox
     Friend WithEvents L_ParmSelect As System.Windows.Forms.Label
-    Friend WithEvents NUD_ParmSelect As System.Windows.Forms.NumericUpDown
+    Friend WithEvents CB_ParmSelect As System.Windows.Forms.ComboBox
     Friend WithEvents B_SaveSetup As System.Windows.Forms.Button
     Friend WithEvents B_SaveDefault As System.Windows.Forms.Button
     Friend WithEvents B_LoadSetup As System.Windows.Forms.Button

@@ -23,6 +23,10 @@ Public Class Form1
         ParamFile = My.Application.Info.DirectoryPath & Path.DirectorySeparatorChar
         UsbM = New USB_code
         numofcommport()
+        For i As Integer = 0 To 50
+            CB_ParmSelect.Items.Add(CStr(i))
+        Next
+        CB_ParmSelect.SelectedIndex = 0
         ' Saving a set writes every set, so the ones already in the file are read first.
         Try
             ReadParm()
@@ -103,8 +107,9 @@ Public Class Form1
         Return crc
     End Function
 
-    Private Sub NUD_ParmSelect_ValueChanged(ByVal sender As Object, ByVal e As EventArgs) Handles NUD_ParmSelect.ValueChanged
-        ParmSelect = CInt(NUD_ParmSelect.Value)
+    Private Sub CB_ParmSelect_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles CB_ParmSelect.SelectedIndexChanged
+        ' The list holds the sets 0 to 50 in order, so the index is the set number.
+        ParmSelect = CB_ParmSelect.SelectedIndex
     End Sub
 
     Private Sub B_SaveSetup_Click(ByVal sender As Object, ByVal e As EventArgs) Handles B_SaveSetup.Click

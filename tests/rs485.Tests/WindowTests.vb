@@ -100,26 +100,26 @@ Public Class WindowTests
                    Window.B_LoadSetup.PerformClick()
                    Assert.Equal(1, Window.LB_Errors.Items.Count)
 
-                   Window.NUD_ParmSelect.Value = 3
-                   Fill("1", "3", "10", "2")
+                   Window.CB_ParmSelect.SelectedIndex = 3
+                   Fill("1", "3", "17", "4")
                    Window.B_SaveSetup.PerformClick()
-                   Fill("2", "4", "20", "4")
+                   Fill("2", "4", "33", "6")
                    Window.B_SaveDefault.PerformClick()
-                   Window.NUD_ParmSelect.Value = 50
-                   Fill("7", "6", "30", "99")
+                   Window.CB_ParmSelect.SelectedIndex = 5
+                   Fill("7", "6", "9", "99")
                    Window.B_SaveSetup.PerformClick()
 
                    Array.Clear(Parm, 0, Parm.Length)
                    Window.B_ClearForm.PerformClick()
                    Assert.Equal("0", Window.TB_NumReg.Text)
-                   Window.NUD_ParmSelect.Value = 3
+                   Window.CB_ParmSelect.SelectedIndex = 3
                    Window.B_LoadSetup.PerformClick()
-                   Assert.Equal({"1", "3", "10", "2"}, Fields())
+                   Assert.Equal({"1", "3", "17", "4"}, Fields())
                    Window.B_LoadDefault.PerformClick()
-                   Assert.Equal({"2", "4", "20", "4"}, Fields())
-                   Window.NUD_ParmSelect.Value = 50
+                   Assert.Equal({"2", "4", "33", "6"}, Fields())
+                   Window.CB_ParmSelect.SelectedIndex = 5
                    Window.B_LoadSetup.PerformClick()
-                   Assert.Equal({"7", "6", "30", "99"}, Fields())
+                   Assert.Equal({"7", "6", "9", "99"}, Fields())
                End Sub)
     End Sub
 
