@@ -1098,7 +1098,7 @@ Module Module1
          {"kg/cm^2        ", "0.07030696"}, _
          {"inSW           ", "26.9484"}, _
          {"ftSW           ", "2.2457"}, _
-         {"mSW            ", "1.46096"}}
+         {"mSW            ", "0.68449"}}
 
     ''' <summary>
     ''' The second index is a register offset from 0 to 150. The highest offset used in the tables
@@ -1573,8 +1573,7 @@ Module Module1
         Dim rxtime2 As Integer
 
         Dim rxack As String
-        ' CommNoRec is cleared before the wait below. The early return from that wait therefore
-        ' leaves it at 0, and leaves modre holding whatever an earlier call put there.
+        ' CommNoRec is cleared before the wait below, which ends early once the reply is in.
         CommNoRec = 0
         dat = ""
         If USB > 0 Then
@@ -1592,8 +1591,8 @@ Module Module1
                 Do 'Delay Function call back..so when the specific timer is up all the readings have been done.
                     UsbM.ReadData()
                     rxtime2 = GetTickCount()
-                    'the modrv limit will let the function exit before the timer is up...
-                    If CommPoint >= rxtime Then Exit Sub
+                    'the modrv limit will let the wait end before the timer is up...
+                    If CommPoint >= rxtime Then Exit Do
                 Loop Until (rxtime2 - rxtime1) > 100
             End If
         End If
@@ -1919,7 +1918,7 @@ Module Module1
                 'An error if 0 or less bytes have been read
                 Exit Sub
             Else
-                myclient(ProductCurrentIndex).GetStream().BeginRead(CommData, 0, 1024, AddressOf DoRead, Nothing)
+                myclient(ProductCurrentIndex).GetStream().BeginRead(CommData, 0, CommData.Length, AddressOf DoRead, Nothing)
             End If
         Catch ex As Exception
         End Try

@@ -47,6 +47,14 @@ Public Class WindowTests
         Assert.EndsWith(" TX: 01 03 00 00 00 02 C4 0B", OnFormText(Function() Window.RTB_TXRX.Lines(Window.RTB_TXRX.Lines.Length - 2)))
         Assert.EndsWith(" RX:  01 03 04 00 00 00 00 FA 33", LastLine(Window.RTB_TXRX))
         Assert.Equal(2, CommNoRec)
+        ' The same request again, with the reply landing while GetModData itself waits for it.
+        OnForm(Sub()
+                   clearbuff()
+                   CommPoint = 0
+                   UsbM.WriteModbusData(mods.Take(8).ToArray())
+                   GetModData()
+               End Sub)
+        Assert.Equal(2, CommNoRec)
 
         Send("1", "6", "5", "1234")
         Assert.Equal(1, CommNoRec)
