@@ -2108,7 +2108,7 @@ Module Module1
             g1 = g1 * xxd(i)
             xx(3, 3) = xx(3, 3) + g1
         Next
-        xx(0, 0) = Convert.ToDouble(DataPnt + 1)
+        xx(0, 0) = DataPnt + 1
         ' Cell (r,c) of the normal matrix is the sum of x^(r+c), so the matrix is constant along
         ' anti-diagonals. Rows 1-3 are filled from the row 0 and row 3 sums; row 3 columns 1-3
         ' already hold x⁴ to x⁶ and only need xx(3,0).
