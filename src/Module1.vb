@@ -1432,7 +1432,7 @@ Module Module1
         End Try
     End Function
     Public Sub IntToFloat(ByVal ival As Long)
-        Dim sign As Long
+        Dim biasedexp As Long
         Dim exp As Double
         Dim myfrac As Long
         Dim mantissa As Double
@@ -1440,10 +1440,10 @@ Module Module1
         ' biased exponent and the remainder the 23-bit fraction, and the result lands in d1.
         ' Example: 1065353216 (0x3F800000) gives exponent 127, fraction 0 and d1 = 1.0; 1073741824
         ' gives d1 = 2.0. An ival of 0 gives 2^-127, not 0.
-        sign = ival \ 8388608
-        myfrac = ival - sign * 8388608.0 'significant
+        biasedexp = ival \ 8388608
+        myfrac = ival - biasedexp * 8388608.0 'significant
         mantissa = 1 + myfrac / 8388608
-        exp = sign - 127
+        exp = biasedexp - 127
         d1 = mantissa * (2 ^ exp)
     End Sub
 
@@ -1578,12 +1578,12 @@ Module Module1
         dat = ""
         If USB > 0 Then
             ' The wait runs only while fewer than modrv replies have been counted in CommPoint.
-            ' The limit is copied into rxtime once, so a change to modrv during the wait has no
+            ' The limit is copied into maxcount once, so a change to modrv during the wait has no
             ' effect.
             If CommPoint < modrv Then
 
-                Dim rxtime As Integer
-                rxtime = modrv
+                Dim maxcount As Integer
+                maxcount = modrv
 
                 ' Polls ReadData for at most about 100 ms of tick count. It is a busy loop and
                 ' holds the calling thread for that whole time.
@@ -1592,7 +1592,7 @@ Module Module1
                     UsbM.ReadData()
                     rxtime2 = GetTickCount()
                     'the modrv limit will let the wait end before the timer is up...
-                    If CommPoint >= rxtime Then Exit Do
+                    If CommPoint >= maxcount Then Exit Do
                 Loop Until (rxtime2 - rxtime1) > 100
             End If
         End If
@@ -1786,13 +1786,13 @@ Module Module1
         ' Probes COM1 to COM16 with the current BDRate, parity and stopbit and lists only ports
         ' that open. A list index is therefore not the port number minus one when ports are
         ' missing. Each probe closes the port again, so SerComm ends closed.
-        Dim Router As Integer
-        For Router = 0 To 15
-            Dim myview As String = Router + 1 & " NA"
+        Dim portindex As Integer
+        For portindex = 0 To 15
+            Dim myview As String = portindex + 1 & " NA"
             Try
-                SerComm.Open(Router + 1, BaudRate(BDRate), 8, parity, stopbit + 1, 512)
+                SerComm.Open(portindex + 1, BaudRate(BDRate), 8, parity, stopbit + 1, 512)
                 If SerComm.IsOpen = True Then
-                    myview = "COM" + CStr(Router + 1)
+                    myview = "COM" + CStr(portindex + 1)
                     My.Forms.Form1.CB_Commport.Items.Add(myview)
                 End If
                 SerComm.Close()
